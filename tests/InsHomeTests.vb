@@ -57,7 +57,7 @@ Public Class InsHomeTests
         Dim client As HttpClient = SignedIn("ADMIN")
         Dim html As String = client.GetStringAsync(PagePath & "?menu=IN").Result
         Dim viewState As String = Text.RegularExpressions.Regex.Match(html, "id=""__VIEWSTATE"" value=""([^""]*)""").Groups(1).Value
-        Dim form As New FormUrlEncodedContent(New Dictionary(Of String, String) From {{"__VIEWSTATE", viewState}, {"ctl00$DoctorContentPlaceHolder$hdnPeriodRange", "30"}})
+        Dim form As New FormUrlEncodedContent(New Dictionary(Of String, String) From {{"__VIEWSTATE", viewState}})
         Dim response = client.PostAsync(PagePath & "?menu=IN", form).Result
         Assert.Equal(HttpStatusCode.OK, response.StatusCode)
         html = response.Content.ReadAsStringAsync().Result
