@@ -17,11 +17,14 @@ Public Class InsHomeTests
         Return New HttpClient(New HttpClientHandler With {.AllowAutoRedirect = False, .CookieContainer = New CookieContainer()}) With {.BaseAddress = New Uri(Site)}
     End Function
 
+    Private Shared Function SignInForm(ByVal userCode As String) As FormUrlEncodedContent
+        Return New FormUrlEncodedContent(New Dictionary(Of String, String) From {{"HoCode", "H01"}, {"UserCode", userCode}, {"UserName", userCode}})
+    End Function
+
     ''' <summary>Signs in through the sign-in page and follows its redirect back to the page.</summary>
     Private Shared Function SignedIn(ByVal userCode As String) As HttpClient
         Dim client As HttpClient = NewClient()
-        Dim form As New FormUrlEncodedContent(New Dictionary(Of String, String) From {{"HoCode", "H01"}, {"UserCode", userCode}, {"UserName", userCode}})
-        Dim response = client.PostAsync("/Login.aspx?ReturnUrl=" & Uri.EscapeDataString(PagePath), form).Result
+        Dim response = client.PostAsync("/Login.aspx?ReturnUrl=" & Uri.EscapeDataString(PagePath), SignInForm(userCode)).Result
         Assert.Equal(PagePath, response.Headers.Location.OriginalString)
         Return client
     End Function
@@ -83,8 +86,7 @@ Public Class InsHomeTests
         Dim response = client.GetAsync(PagePath & "?menu=IN").Result
         Assert.Equal(HttpStatusCode.Found, response.StatusCode)
         Assert.Equal("/Login.aspx?ReturnUrl=%2fInsurance%2fInsHome.aspx%3fmenu%3dIN", response.Headers.Location.OriginalString)
-        Dim form As New FormUrlEncodedContent(New Dictionary(Of String, String) From {{"HoCode", "H01"}, {"UserCode", "ADMIN"}, {"UserName", "Admin"}})
-        response = client.PostAsync(response.Headers.Location.OriginalString, form).Result
+        response = client.PostAsync(response.Headers.Location.OriginalString, SignInForm("ADMIN")).Result
         Assert.Equal(PagePath & "?menu=IN", response.Headers.Location.OriginalString)
         Assert.Equal(HttpStatusCode.OK, client.GetAsync(PagePath & "?menu=IN").Result.StatusCode)
     End Sub
