@@ -133,7 +133,7 @@ Partial Public Class INS_InsHome
         Dim _pNobal As New PatientBLL
         Dim objgenfunn As New GenFunction
         ' A missing "type" key or any failing call lands in the Catch. The Catch logs the error
-        ' and returns pnumber, which stays empty if the conversion itself failed.
+        ' and returns an empty string, as for an unknown patient number.
         Try
             pnumber = _pNobal.PatientNumberConvert(paramData("type"))
             _ptnum = pnumber
@@ -142,14 +142,14 @@ Partial Public Class INS_InsHome
             ' Both "False" and "0" from CheckValidOpNumber count as an unknown patient number.
             If valid = "False" Or valid = "0" Then
                 objgenfunn.RunScript("ShowError('Warning','No such patient.');", True, False)
-                Return pnumber = ""
+                Return ""
             End If
             Return pnumber
         Catch ex As Exception
             Dim gen As New GenFunction
             gen.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & _
                                    " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
-            Return pnumber
+            Return ""
         End Try
     End Function
 

@@ -106,7 +106,7 @@ Public Class InsHomeTests
     Public Sub PatientNumberCheckConvertsKnownAndRejectsUnknown()
         Dim client As HttpClient = SignedIn("ADMIN")
         Assert.Equal("{""d"":""00001001""}", CallMethod(client, "checkPtID", "{""paramData"":{""type"":"" 1001""}}"))
-        Assert.Equal("{""d"":""False""}", CallMethod(client, "checkPtID", "{""paramData"":{""type"":""999""}}"))
+        Assert.Equal("{""d"":""""}", CallMethod(client, "checkPtID", "{""paramData"":{""type"":""999""}}"))
     End Sub
 
     <Fact>
