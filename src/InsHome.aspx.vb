@@ -36,8 +36,7 @@ Partial Public Class INS_InsHome
             If dt IsNot Nothing Then
                 If dt.Rows.Count > 0 Then
                     If Not IsDBNull(dt.Rows(0)("INC_PERIODRANGE")) Then
-                        Dim Num As String = IIf(IsDBNull(dt.Rows(0)("INC_PERIODRANGE")), "", dt.Rows(0)("INC_PERIODRANGE"))
-                        hdnPeriodRange.Value = Num
+                        hdnPeriodRange.Value = dt.Rows(0)("INC_PERIODRANGE")
                     End If
                 End If
             End If
