@@ -126,8 +126,6 @@ Partial Public Class INS_InsHome
     Public Shared Function checkPtID(ByVal paramData As Dictionary(Of String, String)) As String
         Dim _DietCancelDB As New DietBookCancelBLL
         Dim _homeDB As New RegistrationBLL
-        Dim mstDT As New DataTable
-        Dim _ptnum As String
         Dim pnumber As String = ""
         Dim _pNobal As New PatientBLL
         Dim objgenfunn As New GenFunction
@@ -135,9 +133,8 @@ Partial Public Class INS_InsHome
         ' and returns an empty string, as for an unknown patient number.
         Try
             pnumber = _pNobal.PatientNumberConvert(paramData("type"))
-            _ptnum = pnumber
             Dim valid As String = ""
-            valid = _homeDB.CheckValidOpNumber(_ptnum.Trim())
+            valid = _homeDB.CheckValidOpNumber(pnumber.Trim())
             ' Both "False" and "0" from CheckValidOpNumber count as an unknown patient number.
             If valid = "False" Or valid = "0" Then
                 objgenfunn.RunScript("ShowError('Warning','No such patient.');", True, False)
@@ -145,8 +142,7 @@ Partial Public Class INS_InsHome
             End If
             Return pnumber
         Catch ex As Exception
-            Dim gen As New GenFunction
-            gen.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & _
+            objgenfunn.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & _
                                    " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
             Return ""
         End Try
